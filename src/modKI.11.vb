@@ -1,6 +1,5 @@
 Imports System.Numerics
 Partial Module modKI
-    Public Const Const_Kreiszahl_Pi As Double = 3.1415926535897931 'Math.Pi
 
     ''' <summary>
     ''' Members take implicit values counting up from 0 in declaration order, so inserting or moving
@@ -53,15 +52,6 @@ Partial Module modKI
         Public FormelName() As String
         Public FormelLösung() As String
     End Structure
-    Public Structure dt_Gebiete_2
-        'enthält Infos für ein Gebiet auf Variablen genormt
-        Public Symbole As String
-        Public Gebiet As String
-        Public gefunden As Boolean
-        Public Ergebnisse As String
-        Public Variablen() As dt_Variablen
-        Public Symbole_Ex() As dt_Variablen
-    End Structure
     Public Structure dt_Variablen
         Public Symbol As String
         Public Name As String
@@ -77,16 +67,6 @@ Partial Module modKI
         Public Gebiet As String
         Public EinheitErgebnis As String
         Public Verwendet As Boolean
-        Public umgestellt As Boolean
-    End Structure
-    Public Structure dt_Formeln_2
-        Public Gebiet As String
-        Public Formelname As String
-        Public Einheit_Ergebnis As String
-        Public AnzahlVariablen As Integer
-        Public Formel As String
-        Public WurdeBenutzt As Boolean
-        Public VariablenVorgabe As String
         Public umgestellt As Boolean
     End Structure
     Public Structure dt_Zuordnungen

@@ -3,12 +3,6 @@ Imports GARBEMEX.VektorBerechnung
 
 Partial Module modKI
 
-    ''' <summary>
-    ''' Each name is wrapped in commas so that Contains("," &amp; name &amp; ",") matches whole
-    ''' names only; ",e," does not match "e0" or "me".
-    ''' </summary>
-    Public Const Const_Konstanten_Text$ = ",c,e,e0,me,mp,mn,pi,Pi,gn,u,T0,c0,NA,G,Vm,R,F,S,ME,RE,MMo,RMo,"
-
     Function ParseExpression(Expression As String) As Zahlenwert
         Dim a As New Zahlenwert
         Dim indicator As Double

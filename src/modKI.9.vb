@@ -3,7 +3,6 @@ Imports System.Numerics
 Imports System.Text.RegularExpressions
 
 Partial Module modKI
-    Public Const Const_Kreiszahl_Pi As Double = 3.1415926535897931
 
     ''' <summary>
     ''' Berechnet alle Wurzeln einer Komplexen Zahl als komplexe Zahl.

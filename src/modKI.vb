@@ -46,6 +46,56 @@ Partial Module modKI
     ''' </summary>
     Public Const Const_Konstanten_Text As String = ",c,e,e0,me,mp,mn,pi,Pi,gn,u,T0,c0,NA,G,Vm,R,F,S,ME,RE,MMo,RMo,"
 
+    ''' <summary>
+    ''' Eine Konstante für das Menü "Konstanten" und für ConvertNumber, das ein Symbol als Einheit
+    ''' mit Value multipliziert und Einheit übernimmt.
+    ''' </summary>
+    Public Structure dt_Konstante
+        Public Symbol As String
+        Public Name As String
+        Public Value As Double
+        Public Einheit As String
+        Sub New(inSymbol As String, inName As String, inValue As Double, inEinheit As String)
+            Symbol = inSymbol
+            Name = inName
+            Value = inValue
+            Einheit = inEinheit
+        End Sub
+    End Structure
+
+    Public Konstanten() As dt_Konstante
+    Public Konstanten_Anzahl As Integer
+
+    ''' <summary>
+    ''' Füllt Konstanten mit einem Eintrag je Symbol aus Const_Konstanten_Text.
+    ''' </summary>
+    Public Sub Init()
+        Konstanten = {
+            New dt_Konstante("c", "Lichtgeschwindigkeit", Const_Lichtgeschwindigkeit_c, "m/s"),
+            New dt_Konstante("e", "Eulersche Zahl", Const_EulerscheZahl_e, ""),
+            New dt_Konstante("e0", "Elementarladung", Const_Elementarladung_e, "C"),
+            New dt_Konstante("me", "Elektronenmasse", Const_Elektronenmasse_me, "kg"),
+            New dt_Konstante("mp", "Protonenmasse", Const_Protonenmasse_mp, "kg"),
+            New dt_Konstante("mn", "Neutronenmasse", Const_Neutronenmasse_mn, "kg"),
+            New dt_Konstante("pi", "Kreiszahl", Const_Kreiszahl_Pi, ""),
+            New dt_Konstante("Pi", "Kreiszahl", Const_Kreiszahl_Pi, ""),
+            New dt_Konstante("gn", "Normfallbeschleunigung", Const_Normfallbeschleunigung_gn, "m/s²"),
+            New dt_Konstante("u", "Atomare Masseeinheit", Const_AtomareMasseeinheit_u, "kg"),
+            New dt_Konstante("T0", "Nullpunkt", Const_Nullpunkt_T0, "°C"),
+            New dt_Konstante("c0", "Lichtgeschwindigkeit", Const_Lichtgeschwindigkeit_c, "m/s"),
+            New dt_Konstante("NA", "Avogadrokonstante", Const_Avogadrokonstante_NA, "1/mol"),
+            New dt_Konstante("G", "Gravitationskonstante", Const_Gravitationskonstante_G, "m³/(kg*s²)"),
+            New dt_Konstante("Vm", "Normvolumen", Const_Normvolumen_Vm, "l/mol"),
+            New dt_Konstante("R", "Gaskonstante", Const_Gaskonstante_R, "J/(mol*K)"),
+            New dt_Konstante("F", "Faraday", Const_Faraday_F, "C/mol"),
+            New dt_Konstante("S", "Solarkonstante", Const_Solarkonstante_S, "W/m²"),
+            New dt_Konstante("ME", "Erdmasse", Const_Erde_Masse_ME, "kg"),
+            New dt_Konstante("RE", "Erdradius", Const_Erde_Radius_RE, "m"),
+            New dt_Konstante("MMo", "Mondmasse", Const_Mond_Masse_MMo, "kg"),
+            New dt_Konstante("RMo", "Mondradius", Const_Mond_Radius_RMo, "m")}
+        Konstanten_Anzahl = Konstanten.GetUpperBound(0)
+    End Sub
+
     Public Const KeinWert As Double = -9.1E-100
     Public testeinheiten As String
     Public testeinheit2 As String
