@@ -454,12 +454,13 @@ Module modDatum
         m_JD_Winter = JDD + KorrD - 1 / 6 / 24
     End Function
     ''' <summary>
-    ''' Until Jahreszeiten_Berechnen has run, all four fields are 0 and every date gives "Winter".
+    ''' The season starts are computed first for m_Jahr, as ConvertJD left it.
     ''' Winter also covers the dates before spring and those from the winter start on. Because m_JD
     ''' is a noon value, a start day counts toward the new season only when the start falls before
     ''' noon.
     ''' </summary>
     Public Function Jahreszeit() As String
+        Jahreszeiten_Berechnen()
         Jahreszeit = "Winter"
         If m_JD >= m_JD_Fruehling And m_JD < m_JD_Sommer Then Jahreszeit = "Frühling"
         If m_JD >= m_JD_Sommer And m_JD < m_JD_Herbst Then Jahreszeit = "Sommer"

@@ -86,11 +86,11 @@ Partial Module modKI
                                 If klclevel = 0 Then Exit For
                             Next
 
-                            ' If the character before "(" is not an operator, the text before it
+                            ' If the character before "(" is not "+" or "-", the text before it
                             ' is kept together with the bracket as one token.
                             If pos > 1 Then
                                 unterfunk = inhalt.Substring(pos - 1, 1)
-                                If Not (unterfunk = "+" Or unterfunk = "-" Or unterfunk = "*" Or unterfunk = "/" Or unterfunk = "\" Or unterfunk = "^") Then
+                                If Not (unterfunk = "+" Or unterfunk = "-") Then
                                     teilfunk = inhalt.Substring(pos_first, pos_akt - pos_first + 1)
                                     liste_Token(liste_index).Text = teilfunk
                                     liste_index += 1
@@ -298,7 +298,7 @@ Partial Module modKI
                 Form1.ListMetrisch.Items.Add("rs: " + exp)
                 Form1.ListMetrisch.Items.Add(liste_Token(500).Text)
 
-                result = liste_Token(500).Text
+                If liste_Token(500).Text <> "" Then result = liste_Token(500).Text
                 liste_Token(500).Text = ""
 
             Next
