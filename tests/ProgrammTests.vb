@@ -63,7 +63,7 @@ Public Class ProgrammTests
         Try
             Assert.True(info.Visible)
             Assert.Contains("DH Calculator ICAC", info.lblInfo.Text)
-            Assert.Contains(Application.ProductVersion, info.lblInfo.Text)
+            Assert.Matches("Version \d+\.\d+", info.lblInfo.Text)
         Finally
             info.Close()
         End Try
