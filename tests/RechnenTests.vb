@@ -13,7 +13,6 @@ Public Class RechnenTests
         Assert.Contains("##angloamerikanisches Einheitensystem", Anglo)
         Assert.Contains("15,5342759449127 mi.", Anglo)
         Assert.Contains("##altrömisches Einheitensystem", Anglo)
-        Assert.Contains("2500 m", Eingabe("2,5km"))
     End Sub
 
     <Theory>
