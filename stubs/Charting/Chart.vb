@@ -3,6 +3,7 @@
 ' bound DataTable as a line with markers, with the axes, their titles and the major grid.
 Imports System
 Imports System.Collections.Generic
+Imports System.Linq
 Imports System.ComponentModel
 Imports System.Data
 Imports System.Drawing
@@ -84,6 +85,11 @@ Namespace System.Windows.Forms.DataVisualization.Charting
         Public Property MarkerSize As Integer = 5
     End Class
 
+    Friend Structure PointD
+        Public X As Double
+        Public Y As Double
+    End Structure
+
     Public Class Chart
         Inherits Control
         Implements ISupportInitialize
@@ -139,17 +145,22 @@ Namespace System.Windows.Forms.DataVisualization.Charting
             Dim plot As New Rectangle(60, 20, Width - 90, Height - 70)
             If plot.Width < 10 Or plot.Height < 10 Then Return
 
-            ' Value ranges over all series; x is the point index where IsXValueIndexed is set.
+            ' The points of every series, read once; x is the point index where IsXValueIndexed is set.
+            Dim werte As New List(Of List(Of PointD))
             Dim xMin As Double = Double.MaxValue, xMax As Double = Double.MinValue
             Dim yMin As Double = Double.MaxValue, yMax As Double = Double.MinValue
             For Each s As Series In Series
+                Dim punkte As New List(Of PointD)
                 For i As Integer = 0 To tabelle.Rows.Count - 1
-                    Dim x As Double = If(s.IsXValueIndexed, i, Convert.ToDouble(tabelle.Rows(i)(s.XValueMember)))
-                    Dim y As Double = Convert.ToDouble(tabelle.Rows(i)(s.YValueMembers))
-                    If Double.IsNaN(y) Or Double.IsInfinity(y) Then Continue For
-                    xMin = Math.Min(xMin, x) : xMax = Math.Max(xMax, x)
-                    yMin = Math.Min(yMin, y) : yMax = Math.Max(yMax, y)
+                    Dim p As New PointD With {
+                        .X = If(s.IsXValueIndexed, i, Convert.ToDouble(tabelle.Rows(i)(s.XValueMember))),
+                        .Y = Convert.ToDouble(tabelle.Rows(i)(s.YValueMembers))}
+                    If Double.IsNaN(p.Y) Or Double.IsInfinity(p.Y) Then Continue For
+                    punkte.Add(p)
+                    xMin = Math.Min(xMin, p.X) : xMax = Math.Max(xMax, p.X)
+                    yMin = Math.Min(yMin, p.Y) : yMax = Math.Max(yMax, p.Y)
                 Next
+                werte.Add(punkte)
             Next
             If xMin > xMax Then Return
             If xMax = xMin Then xMax = xMin + 1
@@ -196,14 +207,9 @@ Namespace System.Windows.Forms.DataVisualization.Charting
             g.DrawString(area.AxisY.Title, schrift, Brushes.Black, 2, 2)
 
             ' Each series as a line through its points, with a square marker on each.
-            For Each s As Series In Series
-                Dim punkte As New List(Of PointF)
-                For i As Integer = 0 To tabelle.Rows.Count - 1
-                    Dim x As Double = If(s.IsXValueIndexed, i, Convert.ToDouble(tabelle.Rows(i)(s.XValueMember)))
-                    Dim y As Double = Convert.ToDouble(tabelle.Rows(i)(s.YValueMembers))
-                    If Double.IsNaN(y) Or Double.IsInfinity(y) Then Continue For
-                    punkte.Add(New PointF(px(x), py(y)))
-                Next
+            For n As Integer = 0 To Series.Count - 1
+                Dim s As Series = Series(n)
+                Dim punkte As List(Of PointF) = werte(n).Select(Function(p) New PointF(px(p.X), py(p.Y))).ToList
                 If punkte.Count > 1 Then g.DrawLines(Pens.SteelBlue, punkte.ToArray)
                 If s.MarkerStyle = MarkerStyle.Square Then
                     For Each p As PointF In punkte
