@@ -39,8 +39,8 @@ Module Kurvendiskussion
 
         grad = 0 : m = 0 : n = 0 : Dis = 0
         Scheitelpunktsform = "" : Scheitelpunkt = ""
-        c_NS = 0 : c_MA = 0 : c_MI = 0 : c_WS = 0 : c_SS = 0
-        ReDim Nullstellen(0), Maxima(0), Minima(0), Wendestellen(0), Wendestellen_c(0), Sattelstellen(0)
+        c_MA = 0 : c_MI = 0 : c_WS = 0 : c_SS = 0
+        ReDim Maxima(0), Minima(0), Wendestellen(0), Wendestellen_c(0), Sattelstellen(0)
 
         ' Was sich nicht als Polynom lesen lässt, bleibt f(x) = 0.
         Try
@@ -94,10 +94,10 @@ Module Kurvendiskussion
             If Stellen(i).Imaginary <> 0 Then Continue For
             If Vielfachheit(i) Mod 2 = 0 Then
                 Anhängen(Sattelstellen, c_SS, Stellen(i).Real)
-            ElseIf Vielfachheit(i) = 1 And Y_Wert(Stellen(i).Real, Koeffizienten(2)) < 0 Then
-                Anhängen(Maxima, c_MA, Stellen(i).Real)
-            ElseIf Vielfachheit(i) = 1 And Y_Wert(Stellen(i).Real, Koeffizienten(2)) > 0 Then
-                Anhängen(Minima, c_MI, Stellen(i).Real)
+            ElseIf Vielfachheit(i) = 1 Then
+                Dim f2 As Double = Y_Wert(Stellen(i).Real, Koeffizienten(2))
+                If f2 < 0 Then Anhängen(Maxima, c_MA, Stellen(i).Real)
+                If f2 > 0 Then Anhängen(Minima, c_MI, Stellen(i).Real)
             End If
         Next
 
