@@ -79,9 +79,9 @@ Public Class Form1
         Try
 
             ' Only the first "0x" in the text is examined. It counts as a hex prefix when it
-            ' starts the text, when one of + - * / stands right before it, or when any character
-            ' other than "^" follows it. "10x^2" has "0x" at index 1, after a digit and before
-            ' "^", so it stays a function of x. "3+0xFF" counts as hex.
+            ' starts the text, when one of + - * / stands right before it, or when a hex digit
+            ' follows it. "10x^2" and "10x+1" have "0x" at index 1, after a digit and before no
+            ' hex digit, so they stay functions of x. "3+0xFF" counts as hex.
             If txtFormel.Text.Contains("0x") Then
                 Stelle = txtFormel.Text.IndexOf("0x")
 
@@ -100,7 +100,7 @@ Public Class Form1
                 ' well.
                 Try
                     Zeichen = txtFormel.Text.Substring(Stelle + 2, 1)
-                    If Zeichen <> "^" Then
+                    If Zeichen Like "[0-9A-Fa-f]" Then
                         hex_bool = True
                     End If
                 Catch ex As Exception
@@ -815,7 +815,7 @@ Public Class Form1
 
                 ListMetrisch.Items.Add((Einh_Wert * 10 ^ 3).ToString & " g")
 
-                ListMetrisch.Items.Add((Einh_Wert * 0.5).ToString & " Pfund")
+                ListMetrisch.Items.Add((Einh_Wert * 2).ToString & " Pfund")
 
                 ListMetrisch.Items.Add(Einh_Wert.ToString & " kg")  ' das muss unten stehen, denn .NET rechnet in kg als SI-Einheiiten
 
@@ -879,8 +879,8 @@ Public Class Form1
                 ListMetrisch.Items.Add((Einh_Wert * 0.8).ToString & " °Ré")             ' Réaumur
                 ListMetrisch.Items.Add((Einh_Wert * 1.8 + 491.67).ToString & " °Ra")  ' Rankine
 
-                ListMetrisch.Items.Add((Einh_Wert * 21 / 40 + 75).ToString & " °Ro")    ' Rømer
-                ListMetrisch.Items.Add((100 - Einh_Wert * 1.5).ToString & " °De")       ' Delisle
+                ListMetrisch.Items.Add((Einh_Wert * 21 / 40 + 7.5).ToString & " °Ro")    ' Rømer
+                ListMetrisch.Items.Add(((100 - Einh_Wert) * 1.5).ToString & " °De")       ' Delisle
                 ListMetrisch.Items.Add((Einh_Wert * 0.33).ToString & " °N")             ' Newtonskale
 
 
@@ -907,7 +907,7 @@ Public Class Form1
 
                 ListMetrisch.Items.Add((Einh_Wert / 0.180336880111121).ToString & " nit")
                 ListMetrisch.Items.Add((Einh_Wert / 0.198120312590145).ToString & " trit")
-                ListMetrisch.Items.Add((Einh_Wert / 0.41524101186092).ToString & " nat")
+                ListMetrisch.Items.Add((Einh_Wert / 0.180336880111121).ToString & " nat")
                 ListMetrisch.Items.Add((Einh_Wert / 0.5).ToString & " nib")
 
                 ListAnglo.Items.Add((Einh_Wert / 1000).ToString & " kB")
@@ -981,9 +981,7 @@ Public Class Form1
                 ListMetrischOnly(True)
 
                 Try
-                    ' A Single keeps about 7 significant digits. Near JD 2400000 its steps are
-                    ' 0.25 days, so the time of day is resolved only to quarter days.
-                    m_JD = Convert.ToSingle(Einh_Wert)
+                    m_JD = Convert.ToDouble(Einh_Wert)
                     ConvertJD()
 
                     ListMetrisch.Items.Add(Datum_ToString())
@@ -1060,7 +1058,7 @@ Public Class Form1
                         ' row and every row after it, while rows added before it stay. Negative
                         ' values come out as 64-bit two's complement.
                         ListMetrisch.Items.Add("Hex: " & FormatZahl(Hex(CType(zwischen.Zahl.Real, Long)), 4))
-                        ' 255 shows as " 00FF" in hex and " 000 377" in octal.
+                        ' 255 shows as " 00FF" in hex and " 377" in octal.
                         ListMetrisch.Items.Add("Oct: " & FormatZahl(Convert.ToString(Convert.ToInt64(zwischen.Zahl.Real), 8), 3))
 
                         bit = BaseConvert(zwischen.Zahl.Real.ToString, 10, 2)
@@ -1341,7 +1339,7 @@ Public Class Form1
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.1591132, -1) & " bbl. (Imp.)")
 
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.1192405, -1) & " bl. (U.S.)")
-                    ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.01589873, -1) & " bbl. (U.S.)")
+                    ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.1589873, -1) & " bbl. (U.S.)")
 
                     ' The imperial gallon is 4.54609 l, the US liquid gallon 3.785411784 l and the
                     ' US dry gallon 4.40488377086 l. The metric gallon is taken as 4 l.
@@ -1355,9 +1353,9 @@ Public Class Form1
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.3048, -1) & " ft./s²")
                 Case Einheiten.Energie
                     ListAnglo.Items.Add("##" & Text_Sprache(6000))     ' usa
-                    ' These three multiply instead of divide: 1 J is about 9.4782·10^-5 BTU,
+                    ' These three multiply instead of divide: 1 J is about 9.4782·10^-4 BTU,
                     ' 0.7376 ft.lb and 23.7 ft.pdl.
-                    ListAnglo.Items.Add(DoubleZuZahl(Wert * (9.4782 * 10 ^ -5), -1) & " BTU")
+                    ListAnglo.Items.Add(DoubleZuZahl(Wert * (9.4782 * 10 ^ -4), -1) & " BTU")
                     ListAnglo.Items.Add(DoubleZuZahl(Wert * 0.7376, -1) & " ft.lb")
                     ListAnglo.Items.Add(DoubleZuZahl(Wert * 23.7, -1) & " ft.pdl")
                 Case Einheiten.Masse
@@ -1508,12 +1506,11 @@ Public Class Form1
 
         Try
             ' davor nullen auffülllen
-            i = CInt(Temp.Length \ schritte)
+            i = CInt((Temp.Length + schritte - 1) \ schritte)
 
-            ' Padding always adds one more group than the integer quotient. "FF" with 4 becomes
-            ' "00FF", but "ABCD" with 4 becomes "0000ABCD", so a length that divides evenly gains
-            ' a full group of zeros.
-            Temp = Temp.PadLeft((i + 1) * schritte, CChar("0"))
+            ' Padding fills up the last group only: "FF" with 4 becomes "00FF", and "ABCD" with 4
+            ' stays "ABCD".
+            Temp = Temp.PadLeft(i * schritte, CChar("0"))
 
 
             ' After the padding the length is a whole multiple of schritte, so the loop covers
@@ -1950,6 +1947,8 @@ Public Class Form1
 
         End Select
 
+        Zehner.Dispose()
+
     End Sub
 
     Private Sub txtGeo_f_TextChanged(sender As System.Object, e As System.EventArgs) Handles txtGeo_f.TextChanged
@@ -2261,9 +2260,11 @@ Public Class Form1
             stringModeBox.X = CInt(stringModeBox.X + stringModeSize.Width)
             stringModeBox.Y = CInt(stringModeBox.Y + stringModeBox.Height / 4)
             stringModeBox.Height = CInt(stringModeBox.Height / 2)
-            e.Graphics.FillRectangle(New SolidBrush(Color.LightGray), e.Bounds)
-            e.Graphics.DrawLine(New Pen(Color.Gold, 2), stringModeBox.X, stringModeBox.Y, e.Bounds.Width, stringModeBox.Y)
-            e.Graphics.DrawString(e.Item.Text.Replace("##", ""), e.Item.Font, New SolidBrush(Color.DarkSlateGray), e.Bounds.Left, e.Bounds.Top)
+            e.Graphics.FillRectangle(Brushes.LightGray, e.Bounds)
+            Using Linie As New Pen(Color.Gold, 2)
+                e.Graphics.DrawLine(Linie, stringModeBox.X, stringModeBox.Y, e.Bounds.Width, stringModeBox.Y)
+            End Using
+            e.Graphics.DrawString(e.Item.Text.Replace("##", ""), e.Item.Font, Brushes.DarkSlateGray, e.Bounds.Left, e.Bounds.Top)
 
         Else
             ' Ordinary rows get a focus rectangle only when selected, and their text is drawn in
@@ -2272,7 +2273,9 @@ Public Class Form1
                 e.DrawFocusRectangle(e.Bounds)
             End If
 
-            e.Graphics.DrawString(e.Item.Text, e.Item.Font, New SolidBrush(e.Item.ForeColor), e.Bounds.Left, e.Bounds.Top)
+            Using Schrift As New SolidBrush(e.Item.ForeColor)
+                e.Graphics.DrawString(e.Item.Text, e.Item.Font, Schrift, e.Bounds.Left, e.Bounds.Top)
+            End Using
 
         End If
 

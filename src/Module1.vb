@@ -563,6 +563,8 @@ Module Module1
                     Return "GCD(Val1;Val2) greatest common divisor"
                 Case 49
                     Return "LCM(Val1;Val2)  least common multiple"
+                Case 50
+                    Return "Random() random number in the range 0..1"
 
                 Case 9999
                     Return "Language: "

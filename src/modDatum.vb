@@ -2,10 +2,9 @@ Imports System.Math
 
 Module modDatum
     ''' <summary>
-    ''' m_JD holds whole day numbers at noon. Single stores whole numbers exactly up to 16,777,216,
-    ''' but near 2.4 million its step is 0.25, so it cannot hold a time of day.
+    ''' m_JD holds day numbers at noon; as a Double it also keeps the fraction of a day.
     ''' </summary>
-    Public m_JD As Single
+    Public m_JD As Double
     Public m_Tag As Long
     Public m_Monat As Long
     Public m_Jahr As Long
@@ -129,7 +128,7 @@ Module modDatum
     End Sub
     ''' <summary>
     ''' Every enum value has a case here; any other value leaves D at 0. Passing m_JD converts it
-    ''' from Single to Long.
+    ''' from Double to Long.
     ''' </summary>
     Public Function DatumsDifferenz(jd1 As Long, jd2 As Long, Optional ByVal Format As DateDiff_Format = DateDiff_Format.ddfDAYS, Optional ByVal Runden As Boolean = False) As Double
         Dim D, D_Korrektur As Double
@@ -164,7 +163,7 @@ Module modDatum
     ''' result is 31 + 1 = 32.
     ''' </summary>
     Public Function TagesZahl() As Long
-        Dim JTemp As Single
+        Dim JTemp As Double
         Dim MTemp, TTemp As Long
         JTemp = m_JD
         MTemp = m_Monat
@@ -182,7 +181,7 @@ Module modDatum
     ''' rounded by CLng, so 4 January (3/7) is week 1 and 5 January (4/7) is week 2.
     ''' </summary>
     Public Function Woche() As Long
-        Dim JTemp As Single
+        Dim JTemp As Double
         Dim MTemp, TTemp As Long
         JTemp = m_JD
         MTemp = m_Monat
@@ -233,8 +232,6 @@ Module modDatum
             m_Tag = e - 31
             ' 26. Ausnahme
             If m_Tag = 26 Then m_Tag = 19
-            ' 25. Ausnahme
-            If m_Tag = 25 Then m_Tag = 18
         End If
         JD_Berechnen()
         JD_Ostern = m_JD
@@ -353,7 +350,7 @@ Module modDatum
                      70 * Cos((243.58 + 9037.513 * TA) * DegToRad) + _
                      58 * Cos((119.81 + 33718.147 * TA) * DegToRad) + _
                      52 * Cos((297.17 + 150.678 * TA) * DegToRad) + _
-                     50 * Cos(2302.246 * DegToRad)
+                     50 * Cos((21.02 + 2281.226 * TA) * DegToRad)
         AstroGradB = 45 * Cos((247.54 + 29929.562 * TA) * DegToRad) + _
                      44 * Cos((325.15 + 31555.956 * TA) * DegToRad) + _
                      29 * Cos((60.93 + 4443.417 * TA) * DegToRad) + _
@@ -378,7 +375,7 @@ Module modDatum
                      70 * Cos((243.58 + 9037.513 * TB) * DegToRad) + _
                      58 * Cos((119.81 + 33718.147 * TB) * DegToRad) + _
                      52 * Cos((297.17 + 150.678 * TB) * DegToRad) + _
-                     50 * Cos(2302.246 * DegToRad)
+                     50 * Cos((21.02 + 2281.226 * TB) * DegToRad)
         AstroGradB = 45 * Cos((247.54 + 29929.562 * TB) * DegToRad) + _
                      44 * Cos((325.15 + 31555.956 * TB) * DegToRad) + _
                      29 * Cos((60.93 + 4443.417 * TB) * DegToRad) + _
@@ -403,7 +400,7 @@ Module modDatum
                      70 * Cos((243.58 + 9037.513 * TC) * DegToRad) + _
                      58 * Cos((119.81 + 33718.147 * TC) * DegToRad) + _
                      52 * Cos((297.17 + 150.678 * TC) * DegToRad) + _
-                     50 * Cos(2302.246 * DegToRad)
+                     50 * Cos((21.02 + 2281.226 * TC) * DegToRad)
         AstroGradB = 45 * Cos((247.54 + 29929.562 * TC) * DegToRad) + _
                      44 * Cos((325.15 + 31555.956 * TC) * DegToRad) + _
                      29 * Cos((60.93 + 4443.417 * TC) * DegToRad) + _
@@ -428,7 +425,7 @@ Module modDatum
                      70 * Cos((243.58 + 9037.513 * TD) * DegToRad) + _
                      58 * Cos((119.81 + 33718.147 * TD) * DegToRad) + _
                      52 * Cos((297.17 + 150.678 * TD) * DegToRad) + _
-                     50 * Cos(2302.246 * DegToRad)
+                     50 * Cos((21.02 + 2281.226 * TD) * DegToRad)
         AstroGradB = 45 * Cos((247.54 + 29929.562 * TD) * DegToRad) + _
                      44 * Cos((325.15 + 31555.956 * TD) * DegToRad) + _
                      29 * Cos((60.93 + 4443.417 * TD) * DegToRad) + _

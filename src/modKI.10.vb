@@ -530,6 +530,7 @@ Partial Module modKI
                 Case "eV"
                     Einheitensystem = Einheiten.Energie
                     zw.wert = dWert * Basis * 1.602E-19
+                    Einheit = "J"
                 Case "ÖE", "oe"
                     Einheitensystem = Einheiten.Energie
                     zw.wert = dWert * 41868000.0
@@ -547,7 +548,7 @@ Partial Module modKI
                     Einheit = "kg/m³"
                 Case "g/l"
                     Einheitensystem = Einheiten.Dichte
-                    zw.wert = dWert / 1000 * Basis
+                    zw.wert = dWert * Basis
                     Einheit = "kg/m³"
 
                 Case "mi/h"
@@ -627,32 +628,41 @@ Partial Module modKI
                 Case "KiB"
                     zw.wert = dWert * 1024.0
                     Einheitensystem = Einheiten.Informatik_Byte
+                    Einheit = "B"
                 Case "MiB"
                     zw.wert = dWert * 1024.0 ^ 2
                     Einheitensystem = Einheiten.Informatik_Byte
+                    Einheit = "B"
                 Case "GiB"
                     zw.wert = dWert * 1024.0 ^ 3
                     Einheitensystem = Einheiten.Informatik_Byte
+                    Einheit = "B"
                 Case "TiB"
                     zw.wert = dWert * 1024.0 ^ 4
                     Einheitensystem = Einheiten.Informatik_Byte
+                    Einheit = "B"
                 Case "PiB"
                     zw.wert = dWert * 1024.0 ^ 5
                     Einheitensystem = Einheiten.Informatik_Byte
+                    Einheit = "B"
                 Case "nit"
                     zw.wert = dWert * 0.180336880111121
                     Einheitensystem = Einheiten.Informatik_Byte
+                    Einheit = "B"
                 Case "nat"
-                    zw.wert = dWert * 0.41524101186092
+                    zw.wert = dWert * 0.180336880111121
                     Einheitensystem = Einheiten.Informatik_Byte
+                    Einheit = "B"
 
                 Case "nib"
                     ' A nibble is half a byte.
                     zw.wert = dWert * 0.5
                     Einheitensystem = Einheiten.Informatik_Byte
+                    Einheit = "B"
                 Case "trit"
                     zw.wert = dWert * 0.198120312590145
                     Einheitensystem = Einheiten.Informatik_Byte
+                    Einheit = "B"
                 Case "rad"
                     Einheitensystem = Einheiten.Winkel
                     zw.wert = dWert

@@ -114,7 +114,7 @@ Partial Module modKI
 
                 ' Turning each minus into "+-" lets Split("+") keep the signs, e.g. "1-2i" becomes
                 ' "1+-2i" and splits into "1" and "-2i".
-                wert = wert.Replace("-", "+-") 'Vorzeichen übertragen
+                wert = wert.Replace("-", "+-").Replace("e+-", "e-").Replace("E+-", "E-") 'Vorzeichen übertragen, nicht im Exponenten
                 ' A leading minus would otherwise leave an empty first part, e.g. "-3i" becomes
                 ' "+-3i" and is turned back into "-3i".
                 If wert.Substring(0, 2) = "+-" Then wert = "-" & wert.Substring(2) 'Minus am Anafang korrigieren
@@ -560,7 +560,7 @@ Partial Module modKI
         Dim a As Double
         Dim r As Double
         Dim nummer As String
-        If NumIn = "" Or BaseIn < 2 Or BaseIn > 36 Or BaseOut < 1 Or BaseOut > 36 Then
+        If NumIn = "" Or BaseIn < 2 Or BaseIn > 36 Or BaseOut < 2 Or BaseOut > 36 Then
             BaseConvert = "0"
             Exit Function
         End If
@@ -569,12 +569,12 @@ Partial Module modKI
         Try
 
             'die Sonderfälle h oder L behandeln (nur solange bei base 2)
-            If v.IndexOf("H") <> -1 Then
+            If BaseIn = 2 And v.IndexOf("H") <> -1 Then
                 v = v.Replace("H", "1")
                 v = v.Replace("L", "0")
             End If
-            If v.IndexOf("L") <> -1 Then
-                v = v.Replace("L", "1")
+            If BaseIn = 2 And v.IndexOf("L") <> -1 Then
+                v = v.Replace("L", "0")
             End If
             vl = v.Length
             For i = 0 To v.Length - 1

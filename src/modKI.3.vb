@@ -20,6 +20,7 @@ Partial Module modKI
                 Einheit_Ergebnis = inEinheit_Ergebnis
                 AnzahlVariablen = inAnzahlVariablen
                 WurdeBenutzt = WurdeBenutzt
+                VariablenVorgabe = inVariablenVorgabe
             End Sub
         End Structure
 

@@ -18,9 +18,9 @@ Partial Module modKI
         Try
             pos = expression.IndexOf("(")
             Functionstring = expression.Substring(0, pos)
-            ' Removes every occurrence of the function name, not only the leading one: "sqrt(x+1)"
-            ' gives "(x+1)", but "sqrt(sqrt(x))" gives "((x))".
-            Dim ErsteFunktion = expression.Replace(Functionstring, "")
+            ' Removes only the leading function name: "sqrt(x+1)" gives "(x+1)", and
+            ' "sqrt(sqrt(x))" gives "(sqrt(x))".
+            Dim ErsteFunktion = expression.Substring(pos)
             ' Rest keeps the closing ")": "pow(2;3)" gives "2;3)".
             Rest = expression.Substring(pos + 1)
             If Rest.Length > 0 Then
@@ -114,7 +114,8 @@ Partial Module modKI
                 ' Else change it.
                 Case "ln", "log", "lg", "ld", "exp"
                 Case "root3"
-                    functiontoCheck = "(" + links + ")^2"
+                    functiontoCheck = "(" + links + ")^3"
+                    expression = ErsteFunktion
                 Case "root"
                     Exit Select
                 Case "pow"
@@ -128,6 +129,7 @@ Partial Module modKI
                     Z.Zahl = New Complex(ergebnis, 0)
                 Case "pow2"
                     functiontoCheck = "sqrt(" + links + ")"
+                    expression = ErsteFunktion
                 Case "sec" 'Sekante
                     Z.Zahl = 1 / Complex.Cos(vektorZ(0).Zahl)
                     Einheitensystem = Einheiten.Zahlensystem

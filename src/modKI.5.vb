@@ -88,7 +88,7 @@ Partial Module modKI
 
                             ' If the character before "(" is not "+" or "-", the text before it
                             ' is kept together with the bracket as one token.
-                            If pos > 1 Then
+                            If pos > 0 Then
                                 unterfunk = inhalt.Substring(pos - 1, 1)
                                 If Not (unterfunk = "+" Or unterfunk = "-") Then
                                     teilfunk = inhalt.Substring(pos_first, pos_akt - pos_first + 1)
@@ -207,9 +207,9 @@ Partial Module modKI
                                 If klclevel = 0 Then Exit For
                             Next
 
-                            If pos > 1 Then
+                            If pos > 0 Then
                                 unterfunk = inhalt.Substring(pos - 1, 1)
-                                If Not (unterfunk = "+" Or unterfunk = "-" Or unterfunk = "*" Or unterfunk = "/" Or unterfunk = "\" Or unterfunk = "^") Then
+                                If Not (unterfunk = "*" Or unterfunk = "/") Then
                                     teilfunk = inhalt.Substring(pos_first, pos_akt - pos_first + 1)
                                     liste_Token(liste_index).Text = teilfunk
                                     liste_index += 1

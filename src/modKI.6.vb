@@ -441,8 +441,8 @@ Partial Module modKI
                     Case "/" ' Dividieren
                         Term = term_stack(i + 1)
                         If Term.isBruch And Zwischenergebnis.isBruch Then
-                            Zwischenergebnis.zähler = Term.zähler * Zwischenergebnis.nenner
-                            Zwischenergebnis.nenner = Term.nenner * Zwischenergebnis.zähler
+                            Zwischenergebnis.zähler = Zwischenergebnis.zähler * Term.nenner
+                            Zwischenergebnis.nenner = Zwischenergebnis.nenner * Term.zähler
                             Zwischenergebnis = BruchKürzen(Zwischenergebnis)
                             Zwischenergebnis.isBruch = True
                         ElseIf Term.isBruch And Not Zwischenergebnis.isBruch Then
@@ -553,8 +553,9 @@ Partial Module modKI
                             EinheitString = "jd"
                         End If
 
-                        ' Runs for every "+", after any vector, fraction or date branch above.
-                        Zwischenergebnis.Zahl = Zwischenergebnis.Zahl + Term.Zahl
+                        ' Runs for every "+" after any vector or fraction branch above. A date plus a
+                        ' date keeps the Julian day the date branch has set.
+                        If Not (Term.isZeit And Zwischenergebnis.isZeit) Then Zwischenergebnis.Zahl = Zwischenergebnis.Zahl + Term.Zahl
                         ' Prüfen, ob komplexer Relationsteil keinen großen Wert hat und wenn, ignorieren
                         If Abs(Zwischenergebnis.Zahl.Imaginary) < 0.00000001 Then
                             Zwischenergebnis.Zahl = New Numerics.Complex(Zwischenergebnis.Zahl.Real, 0)
@@ -567,7 +568,7 @@ Partial Module modKI
                             Zwischenergebnis.isVector = True
                             'Einheit wurde oben schon abgefragt
                         ElseIf Term.isBruch And Zwischenergebnis.isBruch Then
-                            Zwischenergebnis.zähler = Term.zähler * Zwischenergebnis.nenner - Zwischenergebnis.zähler * Term.nenner
+                            Zwischenergebnis.zähler = Zwischenergebnis.zähler * Term.nenner - Term.zähler * Zwischenergebnis.nenner
                             Zwischenergebnis.nenner = Term.nenner * Zwischenergebnis.nenner
                             Zwischenergebnis = BruchKürzen(Zwischenergebnis)
                             Zwischenergebnis.isBruch = True
@@ -601,7 +602,7 @@ Partial Module modKI
                             EinheitString = "jd"
                         End If
 
-                        Zwischenergebnis.Zahl = Zwischenergebnis.Zahl - Term.Zahl
+                        If Not (Term.isZeit And Zwischenergebnis.isZeit) Then Zwischenergebnis.Zahl = Zwischenergebnis.Zahl - Term.Zahl
                         ' Prüfen, ob komplexer Relationsteil keinen großen Wert hat und wenn, ignorieren
                         If Abs(Zwischenergebnis.Zahl.Imaginary) < 0.00000001 Then
                             Zwischenergebnis.Zahl = New Numerics.Complex(Zwischenergebnis.Zahl.Real, 0)
@@ -625,6 +626,8 @@ Partial Module modKI
         If Zwischenergebnis.isBruch = True Then Zwischenergebnis = BruchKürzen(Zwischenergebnis)
 
         Term = Zwischenergebnis
+        ' The passes compute Zahl only; wert, which argument lists and vectors read, follows it.
+        Term.wert = Term.Zahl.Real
         ' The returned unit is EinheitString, not the running value's own unit field.
         Term.einheit = EinheitString
         a = Term
@@ -645,10 +648,10 @@ Partial Module modKI
 
         If zres.Zeit.Tag > MonatsTage(z1.Zeit.Monat) Then
             zres.Zeit.Monat += 1
-            zres.Zeit.Tag = zres.Zeit.Tag - MonatsTage(z1.Zeit.Monat - 1) + 1
+            zres.Zeit.Tag = zres.Zeit.Tag - MonatsTage(z1.Zeit.Monat)
         End If
 
-        Do Until zres.Zeit.Monat < 12
+        Do Until zres.Zeit.Monat <= 12
             zres.Zeit.Jahr += 1
             zres.Zeit.Monat = zres.Zeit.Monat - 12
         Loop

@@ -44,8 +44,8 @@ Partial Module modKI
                 ' Text before the "(" stays in the same component, e.g. "2*(a;b)" is a single
                 ' value.
                 Text2 = Text.Substring(StartIndex, KlammerZu + 1 - StartIndex)
-                If Text2.Substring(1, 1) = ";" Then
-                    Text2 = Text2.Substring(2)
+                If Text2.Substring(0, 1) = ";" Then
+                    Text2 = Text2.Substring(1)
                 End If
                 result = ParseExpression(Text2)
                 MatrixWert(MatrixIndex) = result

@@ -92,25 +92,27 @@ Partial Module modKI
                             var(quant) = CheckForFunction.wert
                             pos = q + 1
                             i = q
+                            ' A ";" right after the group ends it and starts no empty argument.
+                            If Mid(onlyVar, q + 2, 1) = ";" Then pos = q + 2 : i = q + 1
 
                             quant += 1
                     End Select
 
                 Next
 
-                ' The text after the last separator is the final argument. It still contains the
-                ' call's closing ")".
-                If pos <= onlyVar.Length Then
+                ' The text after the last separator is the final argument. The caller passes the
+                ' call without its closing ")", so after a closing group no text and no argument
+                ' is left.
+                If pos < onlyVar.Length Then
                     param = onlyVar.Substring(pos)
                     param = param.Replace(";", Nothing)
                     CheckForFunction = ParseExpression(param)
                     params_num(quant) = CheckForFunction
                     var(quant) = CheckForFunction.wert
+                    ' quant now counts every argument, including the final one. mean divides by
+                    ' it, so mean(2;4;6) gives 12 / 3 = 4.
+                    quant += 1
                 End If
-
-                ' quant now counts every argument, including the final one. mean divides by it, so
-                ' mean(2;4;6) gives 12 / 3 = 4.
-                quant += 1
 
             End If
 

@@ -85,14 +85,14 @@ Partial Module modKI
     ''' <param name="input">Zahl als String</param>
     ''' <returns>Boolsche Aussage ob die Zahl im Text dargestellt werden kann</returns>
     Public Function isNumeric(input As String) As Boolean
-        ' Dots and commas may appear in any number and position. An empty string or a lone "-"
-        ' also matches.
-        Return Regex.IsMatch(input.Trim(), "\A-{0,1}[0-9.,]*\Z")
+        ' Dots and commas may appear in any number and position, and an exponent such as "e-7"
+        ' may follow. An empty string or a lone "-" also matches.
+        Return Regex.IsMatch(input.Trim(), "\A-{0,1}[0-9.,]*([eE]-{0,1}[0-9]+){0,1}\Z")
     End Function
     Public Function HiByte(ByVal wparam As Integer) As Integer
         ' Gibt das 2. Byte / High-Byte eines Integer-Wertes zurück.
         ' Entspricht Höherwertiges Byte eines Words
-        Return (wparam \ &H100) And &HFF
+        Return (wparam >> 8) And &HFF
     End Function
 
     ''' <summary>Gibt das erste Byte / Low-Byte einer Integer-Zahl zurück.</summary>
@@ -109,7 +109,7 @@ Partial Module modKI
     ''' <returns>HiWord von wparam</returns>
     Public Function HiWord(ByVal wparam As Long) As Long
         ' Gibt das High-Word eines Long-Wertes zurück.
-        Return (wparam \ &H10000) And &HFFFF&
+        Return (wparam >> 16) And &HFFFF&
     End Function
 
     ''' <summary>Gibt Lowword einer Long- und Integer-Zahl zurück.</summary>

@@ -12,7 +12,7 @@ Partial Module modKI
     ''' Offset between the Celsius and Kelvin scales, hence negative.
     ''' </summary>
     Public Const Const_Nullpunkt_T0 As Double = -273.15
-    Public Const Const_Avogadrokonstante_NA As Double = 6.022114085774E+23
+    Public Const Const_Avogadrokonstante_NA As Double = 6.022140857E+23
     Public Const Const_Gravitationskonstante_G As Double = 6.67408E-11
     Public Const Const_Normvolumen_Vm As Double = 22.4141
     Public Const Const_Gaskonstante_R As Double = 8.3144598
@@ -156,7 +156,7 @@ Partial Module modKI
         AddSymbolToGebiet(id, "d", "Diagonale", "m")
         AddSymbolToGebiet(id, "ri", "Inkreisradius", "m")
         AddSymbolToGebiet(id, "ru", "Umkreisradius", "m")
-        id = AddGebiet(",a,u,V,Ao,Am,d,", "Würfel")
+        id = AddGebiet(",a,u,V,Ao,Am,d,e,", "Würfel")
         AddSymbolToGebiet(id, "a", "Seite", "m")
         AddSymbolToGebiet(id, "u", "Umfang", "m")
         AddSymbolToGebiet(id, "d", "Seitendiagonale", "m")

@@ -26,6 +26,7 @@ Public Class KurvendiskussionTests
         Assert.Contains("Anstieg: 63,4°", z)
         Assert.Contains("y-Achsenabschnitt: 1", z)
         Assert.Contains("1: -0,5", z)
+        Assert.Contains("f(x) = 10x+1", Eingabe("10x+1"))
         z = Eingabe("x^2-4")
         Assert.Contains("Scheitelpunkt: S(0|-4)", z)
         Assert.Contains("Diskriminante: 16", z)

@@ -9,6 +9,8 @@ Public Class UmstellenTests
     <InlineData("y=x+3-z:x", "y-3+z")>
     <InlineData("F=m*a:a", "(F)/m")>
     <InlineData("r=sqrt(A/Pi):A", "(((r))^2)*Pi")>
+    <InlineData("y=root3(x):x", "((y))^3")>
+    <InlineData("y=x*2^(a):x", "(y)/2^(a)")>
     Sub Umstellen_nach_Variable(Formel As String, Ergebnis As String)
         Dim z = Eingabe(Formel)
         Assert.Contains(Ergebnis, z.Last)
@@ -24,6 +26,7 @@ Public Class UmstellenTests
         z = Eingabe("U=230;I=2;P=?")
         Assert.Contains("Leistung: P = 460 W", z)
         Assert.Contains("Widerstand: R = 115 Ohm", z)
+        Assert.Contains("Seite: a = 1,73205080756888 m (umgestellt)", Eingabe("e=3;a=?"))
     End Sub
 
     <Fact>
