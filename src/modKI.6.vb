@@ -551,11 +551,11 @@ Partial Module modKI
                             Zwischenergebnis.Zahl = New System.Numerics.Complex(Zwischenergebnis.wert, 0)
                             Zwischenergebnis.einheit = "jd"
                             EinheitString = "jd"
+                        Else
+                            ' Runs for every "+" but a date plus a date, after any vector or
+                            ' fraction branch above.
+                            Zwischenergebnis.Zahl = Zwischenergebnis.Zahl + Term.Zahl
                         End If
-
-                        ' Runs for every "+" after any vector or fraction branch above. A date plus a
-                        ' date keeps the Julian day the date branch has set.
-                        If Not (Term.isZeit And Zwischenergebnis.isZeit) Then Zwischenergebnis.Zahl = Zwischenergebnis.Zahl + Term.Zahl
                         ' Prüfen, ob komplexer Relationsteil keinen großen Wert hat und wenn, ignorieren
                         If Abs(Zwischenergebnis.Zahl.Imaginary) < 0.00000001 Then
                             Zwischenergebnis.Zahl = New Numerics.Complex(Zwischenergebnis.Zahl.Real, 0)
@@ -600,9 +600,9 @@ Partial Module modKI
                             Zwischenergebnis.Zahl = New System.Numerics.Complex(Zwischenergebnis.wert, 0)
                             Zwischenergebnis.einheit = "jd"
                             EinheitString = "jd"
+                        Else
+                            Zwischenergebnis.Zahl = Zwischenergebnis.Zahl - Term.Zahl
                         End If
-
-                        If Not (Term.isZeit And Zwischenergebnis.isZeit) Then Zwischenergebnis.Zahl = Zwischenergebnis.Zahl - Term.Zahl
                         ' Prüfen, ob komplexer Relationsteil keinen großen Wert hat und wenn, ignorieren
                         If Abs(Zwischenergebnis.Zahl.Imaginary) < 0.00000001 Then
                             Zwischenergebnis.Zahl = New Numerics.Complex(Zwischenergebnis.Zahl.Real, 0)
