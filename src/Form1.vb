@@ -591,7 +591,7 @@ Public Class Form1
                 ListMetrisch.Items.Add(Einh_Wert.ToString & " m/s²")
 
                 ' 9.80665 m/s² is standard gravity, so 9.80665 gives 1 g. 1 Gal is 0.01 m/s².
-                ListMetrisch.Items.Add((Einh_Wert / 9.80665).ToString & " g")
+                ListMetrisch.Items.Add((Einh_Wert / Const_Normfallbeschleunigung_gn).ToString & " g")
 
                 ListMetrisch.Items.Add((Einh_Wert * 100).ToString & " Gal")
                 ' AusgabeUS adds ft./s² once more under its own header.
@@ -679,7 +679,7 @@ Public Class Form1
                 ' 1 mAh is 3.6 C, so 7.2 C gives 2 mAh. The e0 row divides by the elementary
                 ' charge.
                 ListMetrisch.Items.Add((Einh_Wert / 3.6).ToString & " mAh")
-                ListMetrisch.Items.Add((Einh_Wert / (1.602176620898 * 10 ^ -19)).ToString & " e0")
+                ListMetrisch.Items.Add((Einh_Wert / Const_Elementarladung_e).ToString & " e0")
 #End Region
 
             Case Einheiten.Lux
@@ -834,7 +834,7 @@ Public Class Form1
 
                 ' Multiplying by 3.6 gives km/h. The c row divides by the speed of light in m/s.
                 ListMetrisch.Items.Add((Einh_Wert * 3.6).ToString & " km/h")
-                ListMetrisch.Items.Add((Einh_Wert / (299792458)).ToString & " c")
+                ListMetrisch.Items.Add((Einh_Wert / Const_Lichtgeschwindigkeit_c).ToString & " c")
                 ' Beaufort comes from v = 0.836·B^1.5, so 10.8 m/s gives 5.5 Bft.
                 ListMetrisch.Items.Add(Math.Round(((Einh_Wert / 0.836) ^ (2 / 3)), 1).ToString & " Bft")
                 ' Fujita comes from v = 6.3·(F+2)^1.5, and TORRO is half the Beaufort number minus
@@ -873,7 +873,7 @@ Public Class Form1
                 ' The input is °C: 100 gives 212 °F and 373.15 K.
                 ListMetrisch.Items.Add(Einh_Wert.ToString & " °C")
                 ListMetrisch.Items.Add((Einh_Wert * 1.8 + 32).ToString & " °F")
-                ListMetrisch.Items.Add((Einh_Wert + 273.15).ToString & " K")
+                ListMetrisch.Items.Add((Einh_Wert - Const_Nullpunkt_T0).ToString & " K")
 
 
                 ListMetrisch.Items.Add((Einh_Wert * 0.8).ToString & " °Ré")             ' Réaumur

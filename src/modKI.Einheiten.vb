@@ -684,7 +684,7 @@ Partial Module modKI
                     Einheitensystem = Einheiten.Temperatur
                     Einheit = "°C"
                 Case "K"
-                    zw.wert = (dWert) - 273.15
+                    zw.wert = dWert + Const_Nullpunkt_T0
                     Einheitensystem = Einheiten.Temperatur
                     Einheit = "°C"
                 Case "PS"
