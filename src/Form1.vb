@@ -113,7 +113,7 @@ Public Class Form1
                     ' Splits at every ":" and passes only the first two parts, so text after a
                     ' second ":" is ignored. Exit Sub leaves Ausgabe_Ergebnis at the previous
                     ' result.
-                    Dim str() As String = txtFormel.Text.Split(CChar(":"))
+                    Dim str() As String = txtFormel.Text.Split(":"c)
                     ListMetrisch.Items.Add(SolveExpression(str(0), str(1)))
                     Exit Sub
                 Else : KI_SetEingabe(txtFormel.Text)
@@ -981,7 +981,7 @@ Public Class Form1
                 ListMetrischOnly(True)
 
                 Try
-                    m_JD = Convert.ToDouble(Einh_Wert)
+                    m_JD = Einh_Wert
                     ConvertJD()
 
                     ListMetrisch.Items.Add(Datum_ToString())
@@ -1064,7 +1064,7 @@ Public Class Form1
                         bit = BaseConvert(zwischen.Zahl.Real.ToString, 10, 2)
                         bit = FormatZahl(bit, 8)
 
-                        länge = CInt(bit.Length \ 8)
+                        länge = bit.Length \ 8
 
                         ' Leerzeichen in 8er Gruppen einfügen
                         ListMetrisch.Items.Add("Bin: " & bit)
@@ -1506,11 +1506,11 @@ Public Class Form1
 
         Try
             ' davor nullen auffülllen
-            i = CInt((Temp.Length + schritte - 1) \ schritte)
+            i = (Temp.Length + schritte - 1) \ schritte
 
             ' Padding fills up the last group only: "FF" with 4 becomes "00FF", and "ABCD" with 4
             ' stays "ABCD".
-            Temp = Temp.PadLeft(i * schritte, CChar("0"))
+            Temp = Temp.PadLeft(i * schritte, "0"c)
 
 
             ' After the padding the length is a whole multiple of schritte, so the loop covers

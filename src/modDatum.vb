@@ -28,9 +28,9 @@ Module modDatum
     ''' Uses the local date of the machine.
     ''' </summary>
     Public Sub SetzeAufHeute()
-        m_Tag = Convert.ToInt64(DateTime.Today.Day)
-        m_Monat = Convert.ToInt64(DateTime.Today.Month)
-        m_Jahr = Convert.ToInt64(DateTime.Today.Year)
+        m_Tag = DateTime.Today.Day
+        m_Monat = DateTime.Today.Month
+        m_Jahr = DateTime.Today.Year
         JD_Berechnen()
     End Sub
     Public Sub JD_Berechnen()

@@ -86,7 +86,7 @@ Partial Module modKI
                 JD_Berechnen()
                 zw.isZeit = True
                 ' The Julian day is stored as the value, and the unit "jd" marks it as a date.
-                zw.wert = Convert.ToDouble(m_JD)
+                zw.wert = m_JD
                 zw.Zahl = New Complex(zw.wert, 0)
                 zw.einheit = "jd"
                 ConvertNumber = zw
