@@ -1099,11 +1099,11 @@ Public Class Form1
 
         ' The block is shown only when EinheitenAusgabeJaNein accepts the localized name. The
         ' blank separator row is added even when the quantity has no Roman units.
-        If EinheitenAusgabeJaNein(Text_Sprache(6004)) Then
+        If EinheitenAusgabeJaNein(Text_Sprache(EinheitensystemAusgabe.Rom)) Then
 
             Select Case Einheitensystem
                 Case Einheiten.laenge
-                    ListAnglo.Items.Add("##" & Text_Sprache(6004)) ' Antikes Rom
+                    ListAnglo.Items.Add("##" & Text_Sprache(EinheitensystemAusgabe.Rom)) ' Antikes Rom
                     ' All factors are multiples of the pes, 0.296352 m. digitus is 1/16, palmus
                     ' 1/4, cubitus 1.5, gradus 2.5, passus 5, pertica 10, actus 120, stadium 625,
                     ' mille passus 5000 and leuga 7500 of it.
@@ -1120,7 +1120,7 @@ Public Class Form1
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 2222.6399999999994, 3) & " Leuge, " & "leuga")
 
                 Case Einheiten.Flaeche
-                    ListAnglo.Items.Add("##" & Text_Sprache(6004)) ' Antikes Rom
+                    ListAnglo.Items.Add("##" & Text_Sprache(EinheitensystemAusgabe.Rom)) ' Antikes Rom
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.08762, 3) & " Quadratfuß, " & "pes quadratus")
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 8.762, 3) & " Quadratrute, " & "scripulum")
 
@@ -1139,7 +1139,7 @@ Public Class Form1
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 2019200, 3) & " Quadruplex, " & "saltus")
 
                 Case Einheiten.Volumen
-                    ListAnglo.Items.Add("##" & Text_Sprache(6004)) ' Antikes Rom
+                    ListAnglo.Items.Add("##" & Text_Sprache(EinheitensystemAusgabe.Rom)) ' Antikes Rom
                     ' Volumes are in m³. The sextarius is 0.00054 m³, and the hemina, quartarius,
                     ' congius and semodius are 1/2, 1/4, 6 and 8 of it.
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.0000112, 3) & " Löffelvoll, " & "ligula")
@@ -1162,7 +1162,7 @@ Public Class Form1
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.00863, 3) & " Metze, " & "modius")
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.0259, 3) & " Scheffel, " & "quadrantal")
                 Case Einheiten.Masse
-                    ListAnglo.Items.Add("##" & Text_Sprache(6004)) ' Antikes Rom
+                    ListAnglo.Items.Add("##" & Text_Sprache(EinheitensystemAusgabe.Rom)) ' Antikes Rom
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.000047, 3) & " Gran, " & "granum")
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.0000705, 3) & " Chalkus, " & "chalcus")
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.000188, 3) & " Siliqua, " & "siliqua")
@@ -1184,11 +1184,11 @@ Public Class Form1
     Private Sub AusgabeRussland(zwischen As VektorBerechnung.Zahlenwert)
         Dim Wert As Double = zwischen.Zahl.Real
 
-        If EinheitenAusgabeJaNein(Text_Sprache(6003)) Then
+        If EinheitenAusgabeJaNein(Text_Sprache(EinheitensystemAusgabe.Russland)) Then
 
             Select Case Einheitensystem
                 Case Einheiten.laenge
-                    ListAnglo.Items.Add("##" & Text_Sprache(6003)) ' Russland
+                    ListAnglo.Items.Add("##" & Text_Sprache(EinheitensystemAusgabe.Russland)) ' Russland
                     ' All factors derive from the djuim, 0.0254 m. totschka is 1/100, linija 1/10,
                     ' werschok 1.75, tschetwert 7, fut 12, stopa 14, arschin 28 and saschen 84 of
                     ' it. A werst is 500 saschen and a milja 7 werst.
@@ -1208,7 +1208,7 @@ Public Class Form1
 
 
                 Case Einheiten.Flaeche
-                    ListAnglo.Items.Add("##" & Text_Sprache(6003)) ' Russland
+                    ListAnglo.Items.Add("##" & Text_Sprache(EinheitensystemAusgabe.Russland)) ' Russland
                     ' The area factors are the squares of the lengths: 0.7112² = 0.50580544. A
                     ' dessjatine is 2400 square saschen.
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.00064516, 4) & " Djuim, " & "дюйм")
@@ -1219,7 +1219,7 @@ Public Class Form1
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 10925.3975, 4) & " Dessjatine, " & "десятина")
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 1138062.24, 2) & " Werst, " & "верста")
                 Case Einheiten.Volumen
-                    ListAnglo.Items.Add("##" & Text_Sprache(6003)) ' Russland
+                    ListAnglo.Items.Add("##" & Text_Sprache(EinheitensystemAusgabe.Russland)) ' Russland
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.00328, 3) & " Garnetz, " & "гарнец")
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.006559000000000001, 3) & " Tschetwerka, " & "четверка")
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.026238, 3) & " Tschetwerik, " & "четверик")
@@ -1239,7 +1239,7 @@ Public Class Form1
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.0030748000000000004, 3) & " Tschetwert, " & "четверть")
 
                 Case Einheiten.Masse
-                    ListAnglo.Items.Add("##" & Text_Sprache(6003)) ' Russland
+                    ListAnglo.Items.Add("##" & Text_Sprache(EinheitensystemAusgabe.Russland)) ' Russland
                     ' The factors are fractions and multiples of the funt, 0.4095120384 kg. dolja
                     ' is 1/9216, lot 1/32 and lana 1/12 of it. pud is 40, Korsez 240, berkowetz
                     ' 400 and packen 1200 funt.
@@ -1265,11 +1265,11 @@ Public Class Form1
         Wert = zwischen.Zahl.Real
 
 
-        If EinheitenAusgabeJaNein(Text_Sprache(6002)) Then
+        If EinheitenAusgabeJaNein(Text_Sprache(EinheitensystemAusgabe.Sachsen)) Then
 
             Select Case Einheitensystem
                 Case Einheiten.laenge
-                    ListAnglo.Items.Add("##" & Text_Sprache(6002)) ' Sachsen
+                    ListAnglo.Items.Add("##" & Text_Sprache(EinheitensystemAusgabe.Sachsen)) ' Sachsen
                     ' Most factors are multiples of the Elle, 0.56638 m. Fuß is 1/2, Stab 2,
                     ' Klafter 3, Ackerrute 6 and Straßenrute 8 of it, and the sächsische Postmeile
                     ' is 16000 Ellen.
@@ -1305,11 +1305,11 @@ Public Class Form1
         Dim Wert As Double
         Wert = zwischen.Zahl.Real
 
-        If EinheitenAusgabeJaNein(Text_Sprache(6000)) Then
+        If EinheitenAusgabeJaNein(Text_Sprache(EinheitensystemAusgabe.Angloamerikanisch)) Then
 
             Select Case Einheitensystem
                 Case Einheiten.laenge
-                    ListAnglo.Items.Add("##" & Text_Sprache(6000))     ' usa
+                    ListAnglo.Items.Add("##" & Text_Sprache(EinheitensystemAusgabe.Angloamerikanisch))     ' usa
                     ' The factors are metres per unit: 0.0254 per inch, 0.3048 per foot and 0.9144
                     ' per yard.
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.0254, -1) & " in.")  ' inch (in.)
@@ -1318,7 +1318,7 @@ Public Class Form1
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 1609.3444, -1) & " mi.")    ' mile (mi.)
 
                 Case Einheiten.Flaeche
-                    ListAnglo.Items.Add("##" & Text_Sprache(6000))     ' usa
+                    ListAnglo.Items.Add("##" & Text_Sprache(EinheitensystemAusgabe.Angloamerikanisch))     ' usa
                     ' The square factors are the squares of the lengths: 0.0254² = 0.00064516.
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.00064516, -1) & " sq.in.")  ' square inch (sq.in.)
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.09290304, -1) & " sq.ft.")   ' square foot (sq.ft.)
@@ -1327,7 +1327,7 @@ Public Class Form1
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 4046.872609874, -1) & " ac.")   ' acre (ac.)
 
                 Case Einheiten.Volumen
-                    ListAnglo.Items.Add("##" & Text_Sprache(6000))     ' usa
+                    ListAnglo.Items.Add("##" & Text_Sprache(EinheitensystemAusgabe.Angloamerikanisch))     ' usa
                     ' Volumeneinheiten
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.000016387064, -1) & " cu.in.")  ' cubic inch (cu.in.)
                     ' The cubic factors are the cubes of the lengths: 0.3048³ = 0.028316846592.
@@ -1349,24 +1349,24 @@ Public Class Form1
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.004, -1) & " metric gallon")
 
                 Case Einheiten.Beschleunigung
-                    ListAnglo.Items.Add("##" & Text_Sprache(6000))     ' usa
+                    ListAnglo.Items.Add("##" & Text_Sprache(EinheitensystemAusgabe.Angloamerikanisch))     ' usa
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.3048, -1) & " ft./s²")
                 Case Einheiten.Energie
-                    ListAnglo.Items.Add("##" & Text_Sprache(6000))     ' usa
+                    ListAnglo.Items.Add("##" & Text_Sprache(EinheitensystemAusgabe.Angloamerikanisch))     ' usa
                     ' These three multiply instead of divide: 1 J is about 9.4782·10^-4 BTU,
                     ' 0.7376 ft.lb and 23.7 ft.pdl.
                     ListAnglo.Items.Add(DoubleZuZahl(Wert * (9.4782 * 10 ^ -4), -1) & " BTU")
                     ListAnglo.Items.Add(DoubleZuZahl(Wert * 0.7376, -1) & " ft.lb")
                     ListAnglo.Items.Add(DoubleZuZahl(Wert * 23.7, -1) & " ft.pdl")
                 Case Einheiten.Masse
-                    ListAnglo.Items.Add("##" & Text_Sprache(6000))     ' usa
+                    ListAnglo.Items.Add("##" & Text_Sprache(EinheitensystemAusgabe.Angloamerikanisch))     ' usa
                     ' Wert is in kg. Dividing by the unit's weight in grams and multiplying by
                     ' 1000 gives the count, so 0.45359237 kg gives 16 oz.
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 1.7718451953125 * 1000, -1) & " dr.")
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 28.349523125 * 1000, -1) & " oz.")     ' ounce
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.45359237, -1).ToString & " lb.")      ' "averdupois pound"
                 Case Einheiten.Dichte
-                    ListAnglo.Items.Add("##" & Text_Sprache(6000))     ' usa
+                    ListAnglo.Items.Add("##" & Text_Sprache(EinheitensystemAusgabe.Angloamerikanisch))     ' usa
                     ' Wert is in kg/m³, and 1 oz./cu.in. is about 1.73 g/cm³, or 1730 kg/m³. That
                     ' is why the extra /1000 is there.
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 1.7299940443877 / 1000, -1) & " oz./cu.in.")     ' ounce
@@ -1374,7 +1374,7 @@ Public Class Form1
 
                 Case Einheiten.Geschwindigkeit
                     ' Meile/Stunde
-                    ListAnglo.Items.Add("##" & Text_Sprache(6000))     ' usa
+                    ListAnglo.Items.Add("##" & Text_Sprache(EinheitensystemAusgabe.Angloamerikanisch))     ' usa
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 0.4474, -1) & " mph")
                     ' Knoten
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 1.852 * 3.6, -1) & " kn")
@@ -1403,11 +1403,11 @@ Public Class Form1
     Private Sub AusgabeChina(zwischen As VektorBerechnung.Zahlenwert)
         Dim Wert As Double = zwischen.Zahl.Real
 
-        If EinheitenAusgabeJaNein(Text_Sprache(6001)) Then
+        If EinheitenAusgabeJaNein(Text_Sprache(EinheitensystemAusgabe.Chinesisch)) Then
 
             Select Case Einheitensystem
                 Case Einheiten.laenge
-                    ListAnglo.Items.Add("##" & Text_Sprache(6001))     ' China
+                    ListAnglo.Items.Add("##" & Text_Sprache(EinheitensystemAusgabe.Chinesisch))     ' China
 
                     ' The chi is 1/3 m. Each of hu, si, hao, li, fen and cun is a tenth of the
                     ' next. bu is 5 chi, zhang 10 chi, yin 100 chi, and the 市里 is 500 m.
@@ -1424,7 +1424,7 @@ Public Class Form1
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / 500, -1) & " li, 市里")
 
                 Case Einheiten.Volumen
-                    ListAnglo.Items.Add("##" & Text_Sprache(6001))     ' China
+                    ListAnglo.Items.Add("##" & Text_Sprache(EinheitensystemAusgabe.Chinesisch))     ' China
 
                     ' The sheng is 1 l, so m³ × 1000. ge, shao and cuo step down by tens, and dou
                     ' and dan step up by tens.
@@ -1436,7 +1436,7 @@ Public Class Form1
                     ListAnglo.Items.Add(DoubleZuZahl(Wert * 10, -1) & " dan, 市石")
 
                 Case Einheiten.Flaeche
-                    ListAnglo.Items.Add("##" & Text_Sprache(6001))     ' China
+                    ListAnglo.Items.Add("##" & Text_Sprache(EinheitensystemAusgabe.Chinesisch))     ' China
 
                     ' One square chi is 1/9 m², hence × 9. A mu is 10000/15 m², hence × 15/10000,
                     ' and a qing is 100 mu.
@@ -1450,7 +1450,7 @@ Public Class Form1
                     ListAnglo.Items.Add(DoubleZuZahl(Wert * 15 / 10 ^ 6, -1) & " qing, 市頃 / 市顷")
 
                 Case Einheiten.zeit
-                    ListAnglo.Items.Add("##" & Text_Sprache(6001))     ' China
+                    ListAnglo.Items.Add("##" & Text_Sprache(EinheitensystemAusgabe.Chinesisch))     ' China
 
                     ' A shichen is 2 h, and a ke is 15 min.
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / (60 * 60 * 2), -1) & " shichen, 時辰 / 时辰")        ' 1 Tag = 12 shichen
@@ -1458,7 +1458,7 @@ Public Class Form1
                     ListAnglo.Items.Add(DoubleZuZahl(Wert / (60 * 60 / 2), -1) & " ke (alt), 刻")
 
                 Case Einheiten.Masse
-                    ListAnglo.Items.Add("##" & Text_Sprache(6001))     ' China
+                    ListAnglo.Items.Add("##" & Text_Sprache(EinheitensystemAusgabe.Chinesisch))     ' China
 
                     ' Wert is in kg, so dividing by the unit in grams and multiplying by 1000
                     ' gives the count. 1 kg is 2 jīn of 500 g.
