@@ -2252,17 +2252,17 @@ Public Class Form1
         ' Any text containing "##" anywhere is drawn as a group header. The markers are removed
         ' only in the drawn text, and the item text keeps them.
         If e.Item.Text.Contains("##") Then
-            Dim stringModeBox As Rectangle = e.Bounds
-            Dim stringModeSize As SizeF = e.Graphics.MeasureString(e.Item.Text, e.Item.Font)
+            Dim Linienbereich As Rectangle = e.Bounds
+            Dim Textgroesse As SizeF = e.Graphics.MeasureString(e.Item.Text, e.Item.Font)
 
             ' The gold line starts after the measured width of the text, markers included, at a
             ' quarter of the row height, and runs to the right edge.
-            stringModeBox.X = CInt(stringModeBox.X + stringModeSize.Width)
-            stringModeBox.Y = CInt(stringModeBox.Y + stringModeBox.Height / 4)
-            stringModeBox.Height = CInt(stringModeBox.Height / 2)
+            Linienbereich.X = CInt(Linienbereich.X + Textgroesse.Width)
+            Linienbereich.Y = CInt(Linienbereich.Y + Linienbereich.Height / 4)
+            Linienbereich.Height = CInt(Linienbereich.Height / 2)
             e.Graphics.FillRectangle(Brushes.LightGray, e.Bounds)
             Using Linie As New Pen(Color.Gold, 2)
-                e.Graphics.DrawLine(Linie, stringModeBox.X, stringModeBox.Y, e.Bounds.Width, stringModeBox.Y)
+                e.Graphics.DrawLine(Linie, Linienbereich.X, Linienbereich.Y, e.Bounds.Width, Linienbereich.Y)
             End Using
             e.Graphics.DrawString(e.Item.Text.Replace("##", ""), e.Item.Font, Brushes.DarkSlateGray, e.Bounds.Left, e.Bounds.Top)
 

@@ -482,7 +482,7 @@ Partial Module modKI
         text = text.ToLower
         Dim ZeichenStunden As Long
         Dim ZeichenMinuten As Long
-        Dim ZeichenSekuden As Long
+        Dim ZeichenSekunden As Long
         Dim std As Double
         Dim min As Double
         Dim sek As Double
@@ -504,8 +504,8 @@ Partial Module modKI
         Try
             ZeichenStunden = text.IndexOf("h")
             ZeichenMinuten = text.IndexOf("min")
-            ZeichenSekuden = text.IndexOf("s")
-            If ZeichenStunden = -1 And ZeichenMinuten = -1 And ZeichenSekuden = -1 Then
+            ZeichenSekunden = text.IndexOf("s")
+            If ZeichenStunden = -1 And ZeichenMinuten = -1 And ZeichenSekunden = -1 Then
                 'Version hh:mm:ss
                 ZeichenStunden = text.IndexOf(":")
                 If ZeichenStunden <> -1 Then
@@ -530,16 +530,16 @@ Partial Module modKI
                 End If
             Else
                 'Version 4h33min44s
-                If ZeichenSekuden = ZeichenMinuten Then ZeichenMinuten = -1
+                If ZeichenSekunden = ZeichenMinuten Then ZeichenMinuten = -1
                 If ZeichenStunden <> -1 Then std = Convert.ToDouble(text.Substring(0, ZeichenStunden))
                 If ZeichenMinuten <> -1 Then min = Convert.ToDouble(text.Substring(ZeichenStunden + 1, ZeichenMinuten - ZeichenStunden - 1))
-                If ZeichenSekuden <> -1 Then
+                If ZeichenSekunden <> -1 Then
                     If ZeichenMinuten <> -1 Then
                         'Min->SEK
-                        sek = Convert.ToDouble(text.Substring(ZeichenMinuten + 3, ZeichenSekuden - ZeichenMinuten - 3))
+                        sek = Convert.ToDouble(text.Substring(ZeichenMinuten + 3, ZeichenSekunden - ZeichenMinuten - 3))
                     Else
                         'STUNDEN->SEK
-                        sek = Convert.ToDouble(text.Substring(ZeichenStunden + 1, ZeichenSekuden - ZeichenStunden - 1))
+                        sek = Convert.ToDouble(text.Substring(ZeichenStunden + 1, ZeichenSekunden - ZeichenStunden - 1))
                     End If
                 End If
                 sekunden = (sek + min * 60 + std * 3600).ToString

@@ -215,7 +215,7 @@ Partial Module modKI
     ''' The new index is one past the current upper bound, so KI_Init must have dimensioned
     ''' Formeln_2 first.
     ''' </summary>
-    Private Sub AddFormel2(Formel As String, Einheit As String, Formelname As String, Gebiet As String, AnzalVariablen As Integer, Optional VorgabeVariablen As String = "")
+    Private Sub AddFormel2(Formel As String, Einheit As String, Formelname As String, Gebiet As String, AnzahlVariablen As Integer, Optional VorgabeVariablen As String = "")
         Dim i As Integer
         i = Formeln_2.GetUpperBound(0)
         i += 1
@@ -225,7 +225,7 @@ Partial Module modKI
             .Formel = Formel
             .Einheit_Ergebnis = Einheit
             .Formelname = Formelname
-            .AnzahlVariablen = AnzalVariablen
+            .AnzahlVariablen = AnzahlVariablen
             .VariablenVorgabe = VorgabeVariablen
         End With
     End Sub
@@ -253,13 +253,13 @@ Partial Module modKI
     ''' Symbole_Ex supplies the display name and unit of computed results. A result symbol without
     ''' an entry here gets no name or unit in FormelVerwenden.
     ''' </summary>
-    Private Function AddSymbolToGebiet(GebietIndex As Integer, Symbol As String, Name As String, EInheit As String)
+    Private Function AddSymbolToGebiet(GebietIndex As Integer, Symbol As String, Name As String, Einheit As String)
         Dim index As Integer
         index = Gebiete_2(GebietIndex).Symbole_Ex.GetUpperBound(0)
         index += 1
         ReDim Preserve Gebiete_2(GebietIndex).Symbole_Ex(index)
         With Gebiete_2(GebietIndex).Symbole_Ex(index)
-            .Einheit = EInheit
+            .Einheit = Einheit
             .Name = Name
             .Symbol = Symbol
         End With
