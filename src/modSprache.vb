@@ -1,5 +1,5 @@
 Option Explicit On
-Module Module1
+Module modSprache
 
     ''' <summary>
     ''' Deutsch is the enum's zero value. Until DetectSprache runs, this field reads as Deutsch and
@@ -52,8 +52,7 @@ Module Module1
     End Enum
 
     Public Function EinheitenAusgabeJaNein(ByVal Name As String) As Boolean
-        Dim ret As Boolean = True
-        Return ret
+        Return True
     End Function
 
     '''<summary>
