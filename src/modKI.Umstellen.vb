@@ -1,6 +1,3 @@
-Imports System.Data.SqlClient
-Imports System.Security.Cryptography
-Imports Microsoft.Win32
 Imports System.Numerics
 Imports GARBEMEX.Form1
 Imports GARBEMEX.VektorBerechnung
