@@ -12,15 +12,15 @@ Partial Module modKI
     ''' <returns>Wurzel als Komplexe Zahl (String)</returns>
     Public Function AllRoots(Number As Complex, Root As Integer) As String
         Dim temp As String = ""
-        Dim StrWinkel As Double
-        Dim StrBetrag As Double
+        Dim Winkel As Double
+        Dim Betrag As Double
         Dim i As Integer
-        StrWinkel = Number.Phase
-        StrBetrag = Number.Magnitude ^ (1 / Root)
+        Winkel = Number.Phase
+        Betrag = Number.Magnitude ^ (1 / Root)
         For i = 0 To Root - 1
             ' Roots are spaced 2π/Root apart from the principal one. For -8 with Root 3 this gives
             ' about 1+1.732i, -2 and 1-1.732i.
-            Dim t As Complex = Complex.FromPolarCoordinates(StrBetrag, (StrWinkel / Root) + i * 2 * Const_Kreiszahl_Pi / Root)
+            Dim t As Complex = Complex.FromPolarCoordinates(Betrag, (Winkel / Root) + i * 2 * Const_Kreiszahl_Pi / Root)
             ' Imaginary parts within 1e-5 of zero are printed as a real root, so rounding noise
             ' such as 2e-16 does not show.
             If Math.Abs(t.Imaginary) > 0.00001 Then
