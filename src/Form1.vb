@@ -303,8 +303,6 @@ Public Class Form1
 
             Chart1.Visible = False
 
-            ' Takes the real part only. It changes below only when the unit text is parsed again.
-            Dim Wert As Double = Zahlenwert.Zahl.Real
             hex_bool = False
 
             ' These overrides of Einheitensystem run after parsing in this order, so a vector wins
@@ -526,8 +524,6 @@ Public Class Form1
                     ' Vorsicht! die HEX-Abfrage stammt aus dem Einheiten-Automat
                     ' darum erst NACH dem Einheiten-Automaten
                     Zahlenwert = ConvertNumber(Zahlenwert.Zahl.Real.ToString & Zahlenwert.einheit)
-
-                    Wert = Zahlenwert.Zahl.Real
 
                 End If
 

@@ -82,12 +82,10 @@ Module VektorBerechnung
         '===============================================================================================================================
         'bestimmt die Länge eines Vektors
         '===============================================================================================================================
-        Dim Result As Double
         ' Squaring each component overflows to Infinity once a component exceeds about 1.3e154,
         ' even when the true length would fit in a Double. Example: (3, 4, 0) gives 5 cm; the zero
         ' vector gives 0.
-        Result = Math.Sqrt(Math.Pow(x.x, 2.0R) + Math.Pow(x.y, 2.0R) + Math.Pow(x.z, 2.0R))
-        Laenge = Result
+        Laenge = Math.Sqrt(Math.Pow(x.x, 2.0R) + Math.Pow(x.y, 2.0R) + Math.Pow(x.z, 2.0R))
     End Function
     Function Kreuzprodukt(v1 As Vektor3, v2 As Vektor3) As Vektor3
         '===============================================================================================================================
@@ -106,10 +104,8 @@ Module VektorBerechnung
         '===============================================================================================================================
         'berechnet das Skalarprodukt zweier 3D-Vektoren
         '===============================================================================================================================
-        Dim Result As Double
         ' The result is in cm² and is 0 for perpendicular vectors. Example: (1,2,3)·(4,5,6) = 32.
-        Result = v1.x * v2.x + v1.y * v2.y + v1.z * v2.z
-        Skalarprodukt = Result
+        Skalarprodukt = v1.x * v2.x + v1.y * v2.y + v1.z * v2.z
     End Function
     Function Addieren(v1 As Vektor3, v2 As Vektor3) As Vektor3
         '===============================================================================================================================

@@ -237,22 +237,18 @@ Partial Module modKI
 
                 Case "easter", "ostern"
 
-                    Dim JD_Easter As Double
-
                     ' With an empty first argument, the year stays the one set here. JD_Berechnen
                     ' must run after m_Jahr changes and before Easter is computed.
                     SetzeAufHeute()
 
                     If var(0) <> "" Then m_Jahr = Convert.ToInt64(var(0)) : JD_Berechnen()
                     Berechne_Ostersonntag()
-                    JD_Easter = m_JD
-
                     CheckForFunction.Zeit.Tag = m_Tag
                     CheckForFunction.Zeit.Monat = m_Monat
                     CheckForFunction.Zeit.Jahr = m_Jahr
                     CheckForFunction.isZeit = True
 
-                    CheckForFunction.Zahl = New Complex(JD_Easter, 0)
+                    CheckForFunction.Zahl = New Complex(m_JD, 0)
                     CheckForFunction.einheit = "jd"
                     Einheitensystem = Einheiten.datum
 

@@ -28,7 +28,6 @@ Partial Module modKI
             ' Teile aufsplitten in einzelne Blocks
             ' [Block1] [Oberklammer1] [Block2] [Oberklammer1]
 
-            Dim suchVariable As String = Variable
             inhalt = exp
 
             x = inhalt.Length
@@ -133,7 +132,7 @@ Partial Module modKI
                     If Not liste_Token(pos + 1).Text = Nothing Then
                         ' Contains is a substring test, so any term whose text includes the
                         ' variable's characters stays on this side.
-                        If Not liste_Token(pos + 1).Text.Contains(suchVariable) Then
+                        If Not liste_Token(pos + 1).Text.Contains(Variable) Then
                             ' The leading term has sign "" and never moves in this pass. Example:
                             ' "y=x+3-z" solved for x gives result "y-3+z".
                             Select Case liste_Token(pos).Zeichen
@@ -255,7 +254,7 @@ Partial Module modKI
 
                 For pos = 0 To liste_index
                     If Not liste_Token(pos + 1).Text = Nothing Then
-                        If Not liste_Token(pos + 1).Text.Contains(suchVariable) Then
+                        If Not liste_Token(pos + 1).Text.Contains(Variable) Then
                             Select Case liste_Token(pos).Zeichen
                                 Case "*"
                                     result += "/" + liste_Token(pos + 1).Text
