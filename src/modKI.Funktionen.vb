@@ -1,5 +1,5 @@
 Imports System.Math
-Imports VektorBerechnung
+Imports GARBEMEX.VektorBerechnung
 Imports System.Numerics
 
 

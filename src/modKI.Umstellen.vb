@@ -15,8 +15,6 @@ Partial Module modKI
         Dim pos_first As Long
         Dim pos_akt As Long
         Dim klclevel As Long
-        Dim k_start As Long
-        Dim k_ende As Long
         Dim teilfunk As String
         Dim unterfunk As String
 
