@@ -1596,12 +1596,12 @@ Public Class Form1
         Dim FileName As String = Application.StartupPath & "\" & XML_INI_File
         If System.IO.File.Exists(FileName) = False Then Exit Sub
 
-        Dim ProjektLadenXML As New XmlDocument
+        Dim EinstellungenXML As New XmlDocument
         ' No external resources such as DTDs or entities are fetched while loading.
-        ProjektLadenXML.XmlResolver = Nothing
+        EinstellungenXML.XmlResolver = Nothing
         ' Load throws on a malformed file. Nothing here catches it, so the exception reaches
         ' Form1_Load.
-        ProjektLadenXML.Load(FileName)
+        EinstellungenXML.Load(FileName)
 
     End Sub
 
